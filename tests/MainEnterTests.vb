@@ -36,7 +36,7 @@ Public Class MainEnterTests
         Dim Output As String = Run("""" & File1 & """")
         Assert.Equal("x" & vbLf, File.ReadAllText(File1))
         Assert.DoesNotContain("(.890.=", Output)
-        File.WriteAllText(File1, "y" & vbCrLf)
+        MakeFile("a b.sh", "y" & vbCrLf)
         Output = Run(File1)
         Assert.Equal("y" & vbLf, File.ReadAllText(File1))
         Assert.Contains("(.890.=", Output)
