@@ -15,7 +15,7 @@ Public Class MainEnter
     ''' <summary>
     ''' Removes every carriage-return byte from the file named on the command line and rewrites it
     ''' in place. Returns "" when it finishes or stops early, or "+16=(step)" followed by the
-    ''' exception text when a step throws.
+    ''' exception text, which it also prints, when a step throws.
     ''' </summary>
     Public Shared Function MyMyFunction(ByVal H调试类型 As String) As String
         Dim Errorinfo As Integer = 0
@@ -117,6 +117,7 @@ Public Class MainEnter
             If long_Count2 = 0 Then
                 Errorinfo = 650
                 Dim writefile1234 As System.IO.FileStream = System.IO.File.Create(Write_File_full_Name)
+                writefile1234.Close()
                 Errorinfo = 660
                 Exit Try
             End If
@@ -172,6 +173,7 @@ Public Class MainEnter
             End If
         Catch ex As Exception
             msg = "+16=(" & Errorinfo & ")" & ex.ToString
+            Console.WriteLine(msg)
         End Try
         Return msg
 

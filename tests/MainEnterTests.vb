@@ -43,11 +43,17 @@ Public Class MainEnterTests
     End Sub
 
     <Fact>
-    Public Sub MissingFileOrNoArgumentGivesErrorAndWritesNothing()
+    Public Sub MissingFileNoArgumentOrLockedFileGivesErrorAndWritesNothing()
         Dim File1 As String = Path.Combine(Dir, "none.sh")
         Assert.Contains("(.310.=.a1dos2unix.exe+MainEnter+MyMyFunction.),error,File.Not.Exists,File911=" & File1, Run(File1))
         Assert.False(File.Exists(File1))
         Assert.Contains("error,File.Not.Exists,File911=c:\a\1.sh", Run(""))
+        Dim Locked1 As String = MakeFile("locked.sh", "x" & vbCrLf)
+        Process.Start("chattr", "+i """ & Locked1 & """").WaitForExit()
+        Dim Output As String = Run(Locked1)
+        Process.Start("chattr", "-i """ & Locked1 & """").WaitForExit()
+        Assert.Contains("+16=(861)System.UnauthorizedAccessException", Output)
+        Assert.Equal("x" & vbCrLf, File.ReadAllText(Locked1))
     End Sub
 
     <Fact>
