@@ -3,8 +3,7 @@ Public Class MainEnter
         Return Convert.ToString("1" & 1)
     End Function
     Public Shared Function Main(ByVal CmdArgs() As String) As Integer
-        Dim A1txt As String = ""
-        A1txt = MyMyFunction("")
+        Dim A1txt As String = MyMyFunction("")
         ' Returns 0 only when the result begins with "1".
         If A1txt Like "1*" Then
             Return 0
@@ -19,16 +18,10 @@ Public Class MainEnter
     ''' </summary>
     Public Shared Function MyMyFunction(ByVal H调试类型 As String) As String
         Dim Errorinfo As Integer = 0
-        Static CmdArr(9) As String
-        Static Dic_Serv As New Dictionary(Of String, String)
         Dim Command1 As String = ""
         Dim msg As String = ""
-        Dim Msg2 As String = ""
-        Dim Msg3 As String = ""
-        Dim MsgErr As String = ""
         Dim Command2 As String = ""
         Dim File911 As String
-        Dim File912 As String = ""
         Dim ByteaAll_Read() As Byte
         Dim longADDNEW() As Byte
 
@@ -41,13 +34,6 @@ Public Class MainEnter
         Dim long_byteall As Integer
         Dim bytearr_byte_line13 As Byte
 
-        msg = ""
-        Msg2 = ""
-        Msg3 = ""
-        MsgErr = ""
-        Command2 = ""
-        File912 = ""
-        Command1 = ""
         Try
             ' Errorinfo marks the current step so the catch message can show where the failure
             ' happened.
@@ -57,7 +43,6 @@ Public Class MainEnter
             ' Command is the whole argument string, so a path containing spaces works with or
             ' without quotes.
             Command2 = Trim(Replace(Command1, Chr(34), ""))
-            File911 = ""
             File911 = Trim(Replace(Command2, Chr(34), ""))
             If File911 = "" Then
                 Console.WriteLine("(.110.=.a1dos2unix.exe+MainEnter+MyMyFunction.),Command2=" & Command2)
@@ -87,7 +72,6 @@ Public Class MainEnter
 
             Errorinfo = 360
 
-            long_byteall = 0
             long_byteall = ByteaAll_Read.Length()
             ' An empty file is left as it is.
             If long_byteall = 0 Then
@@ -97,9 +81,7 @@ Public Class MainEnter
             End If
 
 
-            long_i0 = 0
             long_Count1 = 0
-            long_Count2 = 0
             bytearr_byte_line13 = 13
             ' The first pass counts the CR bytes so the output buffer can be sized exactly. For
             ' example, 10 bytes with 2 CRs gives an 8-byte buffer.
@@ -125,7 +107,6 @@ Public Class MainEnter
             ' ReDim takes the upper bound, so this makes exactly long_Count2 elements.
             ReDim longADDNEW(long_Count2 - 1)
             Errorinfo = 710
-            long_writecount = 0
             For long_i0 = 0 To (long_byteall - 1)
                 Errorinfo = 720
                 bytenowchang = ByteaAll_Read(long_i0)
