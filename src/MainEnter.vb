@@ -21,18 +21,18 @@ Public Class MainEnter
         Dim Command1 As String = ""
         Dim msg As String = ""
         Dim Command2 As String = ""
-        Dim File911 As String
+        Dim File_full_Name As String
         Dim ByteaAll_Read() As Byte
-        Dim longADDNEW() As Byte
+        Dim ByteaAll_Write() As Byte
 
         Dim Write_File_full_Name As String
         Dim long_i0 As Integer
-        Dim long_Count1 As Integer
-        Dim long_Count2 As Integer
-        Dim bytenowchang As Byte
+        Dim long_CountCR As Integer
+        Dim long_CountKeep As Integer
+        Dim bytenow As Byte
         Dim long_writecount As Integer
         Dim long_byteall As Integer
-        Dim bytearr_byte_line13 As Byte
+        Dim byte_CR As Byte
 
         Try
             ' Errorinfo marks the current step so the catch message can show where the failure
@@ -43,29 +43,29 @@ Public Class MainEnter
             ' Command is the whole argument string, so a path containing spaces works with or
             ' without quotes.
             Command2 = Trim(Replace(Command1, Chr(34), ""))
-            File911 = Trim(Replace(Command2, Chr(34), ""))
-            If File911 = "" Then
+            File_full_Name = Trim(Replace(Command2, Chr(34), ""))
+            If File_full_Name = "" Then
                 Console.WriteLine("(.110.=.a1dos2unix.exe+MainEnter+MyMyFunction.),Command2=" & Command2)
                 ' With no argument, the tool falls back to this fixed path.
-                File911 = "c:\a\1.sh"
-                Console.WriteLine("(.120.=.a1dos2unix.exe+MainEnter+MyMyFunction.),File911=" & File911)
+                File_full_Name = "c:\a\1.sh"
+                Console.WriteLine("(.120.=.a1dos2unix.exe+MainEnter+MyMyFunction.),File911=" & File_full_Name)
             Else
             End If
             Errorinfo = 150
-            If System.IO.File.Exists(File911) = False Then
+            If System.IO.File.Exists(File_full_Name) = False Then
                 Errorinfo = 310
-                Console.WriteLine("(.310.=.a1dos2unix.exe+MainEnter+MyMyFunction.),error,File.Not.Exists,File911=" & File911)
+                Console.WriteLine("(.310.=.a1dos2unix.exe+MainEnter+MyMyFunction.),error,File.Not.Exists,File911=" & File_full_Name)
                 Errorinfo = 315
                 Exit Try
             Else
                 Errorinfo = 320
-                Console.WriteLine("(.320.=.a1dos2unix.exe+MainEnter+MyMyFunction.),ok,File.Exists,File911=" & File911)
+                Console.WriteLine("(.320.=.a1dos2unix.exe+MainEnter+MyMyFunction.),ok,File.Exists,File911=" & File_full_Name)
             End If
 
 
             Errorinfo = 330
-            ByteaAll_Read = My.Computer.FileSystem.ReadAllBytes(File911)
-            Write_File_full_Name = File911
+            ByteaAll_Read = My.Computer.FileSystem.ReadAllBytes(File_full_Name)
+            Write_File_full_Name = File_full_Name
 
             Errorinfo = 350
             Console.WriteLine("(.360.=.a1dos2unix.exe+MainEnter+MyMyFunction.),write_File_full_Name=" & Write_File_full_Name)
@@ -81,40 +81,40 @@ Public Class MainEnter
             End If
 
 
-            long_Count1 = 0
-            bytearr_byte_line13 = 13
+            long_CountCR = 0
+            byte_CR = 13
             ' The first pass counts the CR bytes so the output buffer can be sized exactly. For
             ' example, 10 bytes with 2 CRs gives an 8-byte buffer.
             For long_i0 = 0 To (long_byteall - 1)
-                bytenowchang = ByteaAll_Read(long_i0)
-                If bytenowchang = bytearr_byte_line13 Then
-                    long_Count1 = long_Count1 + 1
+                bytenow = ByteaAll_Read(long_i0)
+                If bytenow = byte_CR Then
+                    long_CountCR = long_CountCR + 1
                 End If
             Next long_i0
-            long_Count2 = (long_byteall - long_Count1)
+            long_CountKeep = (long_byteall - long_CountCR)
             Console.WriteLine("(.610.=.a1dos2unix.exe+MainEnter+MyMyFunction.)count1=" & long_byteall)
-            Console.WriteLine("(.620.=.a1dos2unix.exe+MainEnter+MyMyFunction.)/r.count2=" & long_Count1)
-            Console.WriteLine("(.630.=.a1dos2unix.exe+MainEnter+MyMyFunction.)count3=" & long_Count2)
+            Console.WriteLine("(.620.=.a1dos2unix.exe+MainEnter+MyMyFunction.)/r.count2=" & long_CountCR)
+            Console.WriteLine("(.630.=.a1dos2unix.exe+MainEnter+MyMyFunction.)count3=" & long_CountKeep)
             ' A file made only of CR bytes is truncated to zero length instead of being written.
-            If long_Count2 = 0 Then
+            If long_CountKeep = 0 Then
                 Errorinfo = 650
-                Dim writefile1234 As System.IO.FileStream = System.IO.File.Create(Write_File_full_Name)
-                writefile1234.Close()
+                Dim writefile As System.IO.FileStream = System.IO.File.Create(Write_File_full_Name)
+                writefile.Close()
                 Errorinfo = 660
                 Exit Try
             End If
             long_writecount = 0
-            ' ReDim takes the upper bound, so this makes exactly long_Count2 elements.
-            ReDim longADDNEW(long_Count2 - 1)
+            ' ReDim takes the upper bound, so this makes exactly long_CountKeep elements.
+            ReDim ByteaAll_Write(long_CountKeep - 1)
             Errorinfo = 710
             For long_i0 = 0 To (long_byteall - 1)
                 Errorinfo = 720
-                bytenowchang = ByteaAll_Read(long_i0)
+                bytenow = ByteaAll_Read(long_i0)
                 Errorinfo = 730
-                If bytenowchang <> bytearr_byte_line13 Then
+                If bytenow <> byte_CR Then
                     long_writecount = long_writecount + 1
                     Errorinfo = 750
-                    longADDNEW(long_writecount - 1) = bytenowchang
+                    ByteaAll_Write(long_writecount - 1) = bytenow
                     Errorinfo = 760
                 End If
             Next long_i0
@@ -123,10 +123,10 @@ Public Class MainEnter
             Errorinfo = 810
             ' Both passes must agree before anything is written. If they differ, the original file
             ' is left untouched.
-            If long_Count2 = long_writecount Then
+            If long_CountKeep = long_writecount Then
             Else
                 Errorinfo = 820
-                Console.WriteLine("(.820.=.a1dos2unix.exe+MainEnter+MyMyFunction.),error,count3<>writecount," & long_Count2 & "," & long_writecount)
+                Console.WriteLine("(.820.=.a1dos2unix.exe+MainEnter+MyMyFunction.),error,count3<>writecount," & long_CountKeep & "," & long_writecount)
                 Errorinfo = 830
                 Exit Try
             End If
@@ -141,7 +141,7 @@ Public Class MainEnter
             Else
             End If
             Errorinfo = 870
-            My.Computer.FileSystem.WriteAllBytes(Write_File_full_Name, longADDNEW, False)
+            My.Computer.FileSystem.WriteAllBytes(Write_File_full_Name, ByteaAll_Write, False)
             Errorinfo = 880
             Console.WriteLine("(.880.=.a1dos2unix.exe+MainEnter+MyMyFunction.)ok,writecount=" & long_writecount)
             Errorinfo = 885
